@@ -24,14 +24,14 @@ Public Class Form_Main
 
                 Try
                     'Loading ini file
-                    Dim reader As New IO.StreamReader("CALTADEX SAM.ini")
-                    ' A non-number, or a value outside the control's range, throws here and leads
-                    ' to the retry prompt. Retrying reads the same file again.
-                    Me.NumericUpDown_FragmentSize.Value = reader.ReadLine()
-                    ' Setting the index raises SelectedIndexChanged, which narrows Maximum for the
-                    ' saved unit.
-                    Me.ComboBox_FragmentSizeUnit.SelectedIndex = reader.ReadLine()
-                    reader.Close()
+                    Using reader As New IO.StreamReader("CALTADEX SAM.ini")
+                        ' A non-number, or a value outside the control's range, throws here and leads
+                        ' to the retry prompt. Retrying reads the same file again.
+                        Me.NumericUpDown_FragmentSize.Value = reader.ReadLine()
+                        ' Setting the index raises SelectedIndexChanged, which narrows Maximum for the
+                        ' saved unit.
+                        Me.ComboBox_FragmentSizeUnit.SelectedIndex = reader.ReadLine()
+                    End Using
 
                     repeat = False
                 Catch ex As Exception
