@@ -145,7 +145,7 @@ Public Class Form_Main
                     If (fragmentNumber <= 999) Then
 
                         'Set directory for destination fragments
-                        Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf("\"c) + 1
+                        Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
                         Dim fileNamePart As String = fileName.Substring(0, fileNameLastIndexOfBackslash)
                         Me.FolderBrowserDialog1.SelectedPath = fileNamePart
 
@@ -185,7 +185,7 @@ Public Class Form_Main
                 If (fileName.EndsWith(".001") = True) Then
 
                     'Set directory for destination fragment
-                    Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf("\"c) + 1
+                    Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
                     Dim fileNamePart As String = fileName.Substring(0, fileNameLastIndexOfBackslash)
                     Me.FolderBrowserDialog1.SelectedPath = fileNamePart
 
@@ -282,8 +282,8 @@ Public Class Form_Main
             If (fileSize >= 0) Then
 
                 'Set name of first fragment
-                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf("\"c) + 1
-                Dim baseName As String = Me.FolderBrowserDialog1.SelectedPath + "\" + fileName.Substring(fileNameLastIndexOfBackslash)
+                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
+                Dim baseName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameLastIndexOfBackslash)
                 Dim fragmentName As String
 
                 Dim totalRead As Long = 0
@@ -510,10 +510,10 @@ Public Class Form_Main
             If (fileSize >= 0) Then
 
                 'Create one target file
-                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf("\"c) + 1
+                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
                 ' The target takes the fragment name without ".001" and is placed in the chosen
                 ' folder.
-                Dim targetName As String = Me.FolderBrowserDialog1.SelectedPath + "\" + fileName.Substring(fileNameLastIndexOfBackslash)
+                Dim targetName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameLastIndexOfBackslash)
                 Dim targetStream As IO.FileStream = Nothing
                 repeat = True
                 While (repeat)

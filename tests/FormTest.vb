@@ -39,23 +39,29 @@ Public MustInherit Class FormTest
         Window.Show()
     End Sub
 
-    ''' <summary>Pumps messages until the worker has ended and the status bar reads Ready.</summary>
-    Protected Sub WaitUntilReady()
+    ''' <summary>Pumps messages, as the program's message loop does, until the condition holds.</summary>
+    Protected Sub PumpUntil(condition As Func(Of Boolean))
         Dim clock = Diagnostics.Stopwatch.StartNew()
         Do
             Application.DoEvents()
             Threading.Thread.Sleep(10)
-        Loop Until Window.ToolStripStatusLabel1.Text.EndsWith("Ready.") OrElse clock.Elapsed.TotalSeconds > 60
+        Loop Until condition() OrElse clock.Elapsed.TotalSeconds > 60
+    End Sub
+
+    ''' <summary>Waits until the worker has ended and the status bar reads Ready.</summary>
+    Protected Sub WaitUntilReady()
+        PumpUntil(Function() Window.ToolStripStatusLabel1.Text.EndsWith("Ready."))
     End Sub
 
     Private Sub answerTimer_Tick(sender As Object, e As EventArgs) Handles answerTimer.Tick
-        If answers.Count = 0 Then Return
+        ' A prompt that the test did not expect is declined, so that a fault ends the run.
+        Dim text = If(answers.Count > 0, answers.Peek(), "No")
         For Each box As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If box IsNot Window AndAlso Not answered.Contains(box) Then
+            Dim button = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = text)
+            If box IsNot Window AndAlso button IsNot Nothing AndAlso Not answered.Contains(box) Then
                 answered.Add(box)
                 Captions.Add(box.Text)
-                Dim button = box.Controls.OfType(Of Button)().First(Function(b) b.Text = answers.Peek())
-                answers.Dequeue()
+                If answers.Count > 0 Then answers.Dequeue()
                 ' A prompt of the worker runs its own message loop on the worker's thread.
                 box.BeginInvoke(New MethodInvoker(AddressOf button.PerformClick))
                 Return
