@@ -363,6 +363,8 @@ Public Class Form_Main
                                                                       "Windows threw this exception:" + vbCrLf + _
                                                                       ex2.Message + vbCrLf + _
                                                                       "Retry?", Me.Text + " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                                            ' Declining leaves the position unknown, so the run ends here.
+                                            repeat = repeat2
                                         End Try
                                     End While
                                 End Try
@@ -405,6 +407,8 @@ Public Class Form_Main
                                                                           "Windows threw this exception:" + vbCrLf + _
                                                                           ex2.Message + vbCrLf + _
                                                                           "Retry?", Me.Text + " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                                                ' Declining leaves the position unknown, so the run ends here.
+                                                repeat = repeat2
                                             End Try
                                         End While
                                     End Try
@@ -602,6 +606,8 @@ Public Class Form_Main
                                                                               "Windows threw this exception:" + vbCrLf + _
                                                                               ex2.Message + vbCrLf + _
                                                                               "Retry?", Me.Text + " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                                                    ' Declining leaves the position unknown, so the run ends here.
+                                                    repeat = repeat2
                                                 End Try
                                             End While
                                         End Try
@@ -640,6 +646,8 @@ Public Class Form_Main
                                                                                   "Windows threw this exception:" + vbCrLf + _
                                                                                   ex2.Message + vbCrLf + _
                                                                                   "Retry?", Me.Text + " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                                                        ' Declining leaves the position unknown, so the run ends here.
+                                                        repeat = repeat2
                                                     End Try
                                                 End While
                                             End Try

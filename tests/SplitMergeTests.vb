@@ -94,6 +94,31 @@ Public Class SplitMergeTests
     End Sub
 
     <Fact>
+    Public Sub DecliningToResetThePositionAfterAFailedWriteEndsTheSplit()
+        ' A 3 MB disk that the source fills but for half a megabyte, so the fragment's first
+        ' megabyte fails to reach it, and so does the flush before each position reset.
+        Dim disk = IO.Path.Combine(Folder, "disk")
+        IO.Directory.CreateDirectory(disk)
+        Diagnostics.Process.Start("mount", "-t tmpfs -o size=3m tmpfs " + disk).WaitForExit()
+        Try
+            Dim fileName = IO.Path.Combine(disk, "in.bin")
+            IO.File.WriteAllBytes(fileName, New Byte(5 * 1024 * 1024 \ 2 - 1) {})
+            OpenWindow()
+            Window.NumericUpDown_FragmentSize.Value = 2
+            Window.ComboBox_FragmentSizeUnit.SelectedIndex = 2
+
+            ' Retry the failed write, then decline to retry the failed position reset.
+            StartWithFile(fileName, "OK", "Yes", "No")
+            WaitUntilReady()
+
+            Assert.Equal(4, Captions.Count)
+            Assert.EndsWith("Ready.", Window.ToolStripStatusLabel1.Text)
+        Finally
+            Diagnostics.Process.Start("umount", "-l " + disk).WaitForExit()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StartRefusesAMergeFileNotEndingIn001AndASplitOf999PlusFragments()
         WriteSource(1000)
         OpenWindow()
