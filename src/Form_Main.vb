@@ -145,8 +145,8 @@ Public Class Form_Main
                     If (fragmentNumber <= 999) Then
 
                         'Set directory for destination fragments
-                        Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
-                        Dim fileNamePart As String = fileName.Substring(0, fileNameLastIndexOfBackslash)
+                        Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
+                        Dim fileNamePart As String = fileName.Substring(0, fileNameFolderLength)
                         Me.FolderBrowserDialog1.SelectedPath = fileNamePart
 
                         If (Me.FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK) Then
@@ -185,8 +185,8 @@ Public Class Form_Main
                 If (fileName.EndsWith(".001") = True) Then
 
                     'Set directory for destination fragment
-                    Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
-                    Dim fileNamePart As String = fileName.Substring(0, fileNameLastIndexOfBackslash)
+                    Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
+                    Dim fileNamePart As String = fileName.Substring(0, fileNameFolderLength)
                     Me.FolderBrowserDialog1.SelectedPath = fileNamePart
 
                     If (Me.FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK) Then
@@ -282,8 +282,8 @@ Public Class Form_Main
             If (fileSize >= 0) Then
 
                 'Set name of first fragment
-                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
-                Dim baseName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameLastIndexOfBackslash)
+                Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
+                Dim baseName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameFolderLength)
                 Dim fragmentName As String
 
                 Dim totalRead As Long = 0
@@ -514,10 +514,10 @@ Public Class Form_Main
             If (fileSize >= 0) Then
 
                 'Create one target file
-                Dim fileNameLastIndexOfBackslash As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
+                Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
                 ' The target takes the fragment name without ".001" and is placed in the chosen
                 ' folder.
-                Dim targetName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameLastIndexOfBackslash)
+                Dim targetName As String = Me.FolderBrowserDialog1.SelectedPath + IO.Path.DirectorySeparatorChar + fileName.Substring(fileNameFolderLength)
                 Dim targetStream As IO.FileStream = Nothing
                 repeat = True
                 While (repeat)
