@@ -146,8 +146,7 @@ Public Class Form_Main
 
                         'Set directory for destination fragments
                         Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
-                        Dim fileNamePart As String = fileName.Substring(0, fileNameFolderLength)
-                        Me.FolderBrowserDialog1.SelectedPath = fileNamePart
+                        Me.FolderBrowserDialog1.SelectedPath = fileName.Substring(0, fileNameFolderLength)
 
                         If (Me.FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 
@@ -186,8 +185,7 @@ Public Class Form_Main
 
                     'Set directory for destination fragment
                     Dim fileNameFolderLength As Integer = fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1
-                    Dim fileNamePart As String = fileName.Substring(0, fileNameFolderLength)
-                    Me.FolderBrowserDialog1.SelectedPath = fileNamePart
+                    Me.FolderBrowserDialog1.SelectedPath = fileName.Substring(0, fileNameFolderLength)
 
                     If (Me.FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 
